@@ -15,7 +15,7 @@ Partial Class Promotions_ApplyPromoToShop
         Dim dtCol As DataTable
         Dim dtSelCol As DataTable
 
-        If Not CBool(User.Identity.IsAuthenticated) Then
+        If Not User.Identity.IsAuthenticated Then
             ' A missing StaffID compares as zero, so it also redirects. This check only runs when
             ' the user is not authenticated.
             If Session.Item("StaffID") <= 0 Then
@@ -84,12 +84,12 @@ Partial Class Promotions_ApplyPromoToShop
         'add only the selected items by the users
         For j = 0 To (Me.ColList.Items.Count - 1)
             If Me.ColList.Items(j).Selected Then
-                strExp = "ProductLevelID = " & Me.ColList.Items(j).Value.ToString
+                strExp = "ProductLevelID = " & Me.ColList.Items(j).Value
                 ' Rows added with Rows.Add stay in the Added state because AcceptChanges is never
                 ' called, so this filter sees every row already in TargetColumns and an ID already
                 ' selected is not added twice.
                 dtResult = TargetColumns.Select(strExp, "", DataViewRowState.Added)
-                rowFound = CBool(dtResult.Length > 0)
+                rowFound = dtResult.Length > 0
                 If Not rowFound Then
                     dtLeftItem = TargetColumns.NewRow
                     dtLeftItem.Item("ProductLevelID") = Me.ColList.Items(j).Value
