@@ -52,8 +52,8 @@ Partial Class Promotions_ApplyPromoToShop
 
     Protected Sub MoveRight_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MoveRight.Click
 
-        Dim dtRightItem As DataRow
         Dim dtLeftItem As DataRow
+        Dim dtRightItem As DataRow
         Dim SourceColumns As DataTable
         Dim TargetColumns As DataTable
         Dim strExp As String
@@ -73,12 +73,12 @@ Partial Class Promotions_ApplyPromoToShop
 
         'keep the existing item
         For i = 0 To (Me.SelColList.Items.Count - 1)
-            dtLeftItem = TargetColumns.NewRow
+            dtRightItem = TargetColumns.NewRow
             ' DataRow.Item falls back to a case-insensitive name match, so "ProductLevelID"
             ' reaches the "ProductlevelID" column.
-            dtLeftItem.Item("ProductLevelID") = Me.SelColList.Items(i).Value
-            dtLeftItem.Item("ProductLevelName") = Me.SelColList.Items(i).Text
-            TargetColumns.Rows.Add(dtLeftItem)
+            dtRightItem.Item("ProductLevelID") = Me.SelColList.Items(i).Value
+            dtRightItem.Item("ProductLevelName") = Me.SelColList.Items(i).Text
+            TargetColumns.Rows.Add(dtRightItem)
         Next
 
         'add only the selected items by the users
@@ -91,18 +91,18 @@ Partial Class Promotions_ApplyPromoToShop
                 dtResult = TargetColumns.Select(strExp, "", DataViewRowState.Added)
                 rowFound = dtResult.Length > 0
                 If Not rowFound Then
-                    dtLeftItem = TargetColumns.NewRow
-                    dtLeftItem.Item("ProductLevelID") = Me.ColList.Items(j).Value
-                    dtLeftItem.Item("ProductLevelName") = Me.ColList.Items(j).Text
-                    TargetColumns.Rows.Add(dtLeftItem)
+                    dtRightItem = TargetColumns.NewRow
+                    dtRightItem.Item("ProductLevelID") = Me.ColList.Items(j).Value
+                    dtRightItem.Item("ProductLevelName") = Me.ColList.Items(j).Text
+                    TargetColumns.Rows.Add(dtRightItem)
                 End If
 
             Else
                 'Reverse the Unselected
-                dtRightItem = SourceColumns.NewRow
-                dtRightItem.Item("ProductLevelID") = Me.ColList.Items(j).Value
-                dtRightItem.Item("ProductLevelName") = Me.ColList.Items(j).Text
-                SourceColumns.Rows.Add(dtRightItem)
+                dtLeftItem = SourceColumns.NewRow
+                dtLeftItem.Item("ProductLevelID") = Me.ColList.Items(j).Value
+                dtLeftItem.Item("ProductLevelName") = Me.ColList.Items(j).Text
+                SourceColumns.Rows.Add(dtLeftItem)
             End If
 
         Next
@@ -121,8 +121,8 @@ Partial Class Promotions_ApplyPromoToShop
     End Sub
 
     Protected Sub MoveLeft_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MoveLeft.Click
-        Dim dtRightItem As DataRow
         Dim dtLeftItem As DataRow
+        Dim dtRightItem As DataRow
 
         Dim SourceColumns As DataTable
         Dim TargetColumns As DataTable
@@ -142,10 +142,10 @@ Partial Class Promotions_ApplyPromoToShop
 
         'keep the existing item
         For i = 0 To (Me.ColList.Items.Count - 1)
-            dtRightItem = SourceColumns.NewRow
-            dtRightItem.Item("ProductLevelID") = Me.ColList.Items(i).Value
-            dtRightItem.Item("ProductLevelName") = Me.ColList.Items(i).Text
-            SourceColumns.Rows.Add(dtRightItem)
+            dtLeftItem = SourceColumns.NewRow
+            dtLeftItem.Item("ProductLevelID") = Me.ColList.Items(i).Value
+            dtLeftItem.Item("ProductLevelName") = Me.ColList.Items(i).Text
+            SourceColumns.Rows.Add(dtLeftItem)
         Next
 
         'add only the selected items by the users
@@ -153,15 +153,15 @@ Partial Class Promotions_ApplyPromoToShop
             ' Selected items go back to the end of the available list. Unselected items stay in
             ' the selected list in their original order.
             If Not Me.SelColList.Items(j).Selected Then
-                dtLeftItem = TargetColumns.NewRow
-                dtLeftItem.Item("ProductLevelID") = Me.SelColList.Items(j).Value
-                dtLeftItem.Item("ProductLevelName") = Me.SelColList.Items(j).Text
-                TargetColumns.Rows.Add(dtLeftItem)
-            Else
-                dtRightItem = SourceColumns.NewRow
+                dtRightItem = TargetColumns.NewRow
                 dtRightItem.Item("ProductLevelID") = Me.SelColList.Items(j).Value
                 dtRightItem.Item("ProductLevelName") = Me.SelColList.Items(j).Text
-                SourceColumns.Rows.Add(dtRightItem)
+                TargetColumns.Rows.Add(dtRightItem)
+            Else
+                dtLeftItem = SourceColumns.NewRow
+                dtLeftItem.Item("ProductLevelID") = Me.SelColList.Items(j).Value
+                dtLeftItem.Item("ProductLevelName") = Me.SelColList.Items(j).Text
+                SourceColumns.Rows.Add(dtLeftItem)
             End If
         Next
 
